@@ -42,7 +42,7 @@
         </table>
         <asp:Button ID="btnShowReport" runat="server" Text="Show Report" />
         <asp:Button ID="btnExportData" runat="server" Text="Export Data" />
-        <asp:Label ID="lbMsg" runat="server" />
+        <asp:Label ID="lbMsg" runat="server" EnableViewState="false" />
         <div id="resultText" runat="server"></div>
     </form>
 </body>

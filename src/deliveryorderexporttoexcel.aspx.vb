@@ -45,7 +45,7 @@ Partial Class Inventory_DeliveryOrderExportToExcel
             ' The start date defaults to day 1 of the current month and the end date to today. If
             ' the year lists lack the current year, setting SelectedValue throws, and the Catch
             ' skips every later step, leaving the company, warehouse and template lists and the
-            ' table empty.
+            ' table empty, and shows the error in lbMsg.
             If Not Me.Page.IsPostBack Then
 
 
@@ -70,7 +70,7 @@ Partial Class Inventory_DeliveryOrderExportToExcel
                 showReport()
             End If
         Catch ex As Exception
-
+            lbMsg.Text = ex.Message
         End Try
 
 
@@ -118,6 +118,7 @@ Partial Class Inventory_DeliveryOrderExportToExcel
         sql += " ORDER BY productlevelname"
 
         t_Data = objDB.List(sql, objCnn)
+        ddlWhareHouse.Items.Clear()
 
         If t_Data.Rows.Count > 0 Then
 
@@ -193,15 +194,17 @@ Partial Class Inventory_DeliveryOrderExportToExcel
 
         '--- get request from ddlDocument and date1,2 ---
         Try
-            ' An impossible date, such as day 31 in a 30-day month, throws here, and the sub exits
-            ' leaving resultText unchanged.
+            ' An impossible date, such as day 31 in a 30-day month, throws here, and the sub shows
+            ' the error in lbMsg and exits leaving resultText unchanged.
             dateStart = New Date(CInt(RdoDocs_DdlYear.SelectedValue), CInt(RdoDocs_DdlMonth.SelectedValue), CInt(RdoDocs_DdlDay.SelectedValue))
         Catch ex As Exception
+            lbMsg.Text = ex.Message
             Exit Sub
         End Try
         Try
             dateEnd = New Date(CInt(RdoDues_DdlYear.SelectedValue), CInt(RdoDues_DdlMonth.SelectedValue), CInt(RdoDues_DdlDay.SelectedValue))
         Catch ex As Exception
+            lbMsg.Text = ex.Message
             Exit Sub
         End Try
 
@@ -232,7 +235,7 @@ Partial Class Inventory_DeliveryOrderExportToExcel
 
                 runDocNum = genDocNo(t_Data.Rows(n).Item("DocumentTypeHeader"), CInt(t_Data.Rows(n).Item("DocumentMonth")), CInt(t_Data.Rows(n).Item("DocumentYear")), CInt(t_Data.Rows(n).Item("DocumentNumber")))
 
-                str.Append("<td>" & runDocNum.ToString & "")
+                str.Append("<td>" & Server.HtmlEncode(runDocNum.ToString) & "")
                 str.Append("</td>")
 
                 If Not IsDBNull(t_Data.Rows(n).Item("DocumentDate")) Then
@@ -245,7 +248,7 @@ Partial Class Inventory_DeliveryOrderExportToExcel
                 End If
 
                 If Not IsDBNull(t_Data.Rows(n).Item("ProductLevelName")) Then
-                    str.Append("<td>" & t_Data.Rows(n).Item("ProductLevelName") & "")
+                    str.Append("<td>" & Server.HtmlEncode(t_Data.Rows(n).Item("ProductLevelName").ToString) & "")
                     str.Append("</td>")
                 Else
                     str.Append("<td>")
@@ -254,7 +257,7 @@ Partial Class Inventory_DeliveryOrderExportToExcel
 
 
                 If Not IsDBNull(t_Data.Rows(n).Item("filename")) Then
-                    str.Append("<td>" & t_Data.Rows(n).Item("filename") & "")
+                    str.Append("<td>" & Server.HtmlEncode(t_Data.Rows(n).Item("filename").ToString) & "")
                     str.Append("</td>")
                 Else
                     str.Append("<td>-")
@@ -270,7 +273,7 @@ Partial Class Inventory_DeliveryOrderExportToExcel
                 End If
 
                 If Not IsDBNull(t_Data.Rows(n).Item("TemplateName")) Then
-                    str.Append("<td>" & t_Data.Rows(n).Item("TemplateName") & "")
+                    str.Append("<td>" & Server.HtmlEncode(t_Data.Rows(n).Item("TemplateName").ToString) & "")
                     str.Append("</td>")
                 Else
                     str.Append("<td>")
@@ -314,14 +317,16 @@ Partial Class Inventory_DeliveryOrderExportToExcel
 
         '--- get request from ddlDocument and date1,2 ---
         Try
-            ' An impossible date makes the export exit with no message and no file.
+            ' An impossible date makes the export show the error in lbMsg and exit with no file.
             dateStart = New Date(CInt(RdoDocs_DdlYear.SelectedValue), CInt(RdoDocs_DdlMonth.SelectedValue), CInt(RdoDocs_DdlDay.SelectedValue))
         Catch ex As Exception
+            lbMsg.Text = ex.Message
             Exit Sub
         End Try
         Try
             dateEnd = New Date(CInt(RdoDues_DdlYear.SelectedValue), CInt(RdoDues_DdlMonth.SelectedValue), CInt(RdoDues_DdlDay.SelectedValue))
         Catch ex As Exception
+            lbMsg.Text = ex.Message
             Exit Sub
         End Try
 
@@ -626,18 +631,18 @@ Partial Class Inventory_DeliveryOrderExportToExcel
             For rowDetail As Integer = 0 To dtData.Rows.Count - 1
                 worksheetsXML.Append(Environment.NewLine & "<Row>")
                 'Add cell content.
-                worksheetsXML.Append("<Cell><Data ss:Type=""String"">" + dtData.Rows(rowDetail).Item("Storerkey").ToString + "</Data></Cell>")
+                worksheetsXML.Append("<Cell><Data ss:Type=""String"">" + System.Security.SecurityElement.Escape(dtData.Rows(rowDetail).Item("Storerkey").ToString) + "</Data></Cell>")
                 worksheetsXML.Append("<Cell><Data ss:Type=""String""></Data></Cell>")
-                worksheetsXML.Append("<Cell><Data ss:Type=""String"">" + dtData.Rows(rowDetail).Item("Customercode").ToString + "</Data></Cell>")
-                worksheetsXML.Append("<Cell><Data ss:Type=""String"">" + dtData.Rows(rowDetail).Item("MaterialCode").ToString + "</Data></Cell>")
-                worksheetsXML.Append("<Cell><Data ss:Type=""String"">" + dtData.Rows(rowDetail).Item("MaterialName").ToString + "</Data></Cell>")
-                worksheetsXML.Append("<Cell><Data ss:Type=""String"">" + dtData.Rows(rowDetail).Item("UnitName").ToString + "</Data></Cell>")
+                worksheetsXML.Append("<Cell><Data ss:Type=""String"">" + System.Security.SecurityElement.Escape(dtData.Rows(rowDetail).Item("Customercode").ToString) + "</Data></Cell>")
+                worksheetsXML.Append("<Cell><Data ss:Type=""String"">" + System.Security.SecurityElement.Escape(dtData.Rows(rowDetail).Item("MaterialCode").ToString) + "</Data></Cell>")
+                worksheetsXML.Append("<Cell><Data ss:Type=""String"">" + System.Security.SecurityElement.Escape(dtData.Rows(rowDetail).Item("MaterialName").ToString) + "</Data></Cell>")
+                worksheetsXML.Append("<Cell><Data ss:Type=""String"">" + System.Security.SecurityElement.Escape(dtData.Rows(rowDetail).Item("UnitName").ToString) + "</Data></Cell>")
                 worksheetsXML.Append("<Cell><Data ss:Type=""String"">" + dtData.Rows(rowDetail).Item("ProductAmount").ToString + "</Data></Cell>")
                 ' CDate assumes documentdate is never DBNull in detail rows. A null would throw,
                 ' and the message goes to lbMsg in exportData.
                 Dim docDate As Date = CDate(dtData.Rows(rowDetail).Item("documentdate"))
                 worksheetsXML.Append("<Cell><Data ss:Type=""String"">" + docDate.ToString("yyyy-MM-dd", InvC) + "</Data></Cell>")
-                worksheetsXML.Append("<Cell><Data ss:Type=""String"">" + dtData.Rows(rowDetail).Item("productlevelname").ToString + "</Data></Cell>")
+                worksheetsXML.Append("<Cell><Data ss:Type=""String"">" + System.Security.SecurityElement.Escape(dtData.Rows(rowDetail).Item("productlevelname").ToString) + "</Data></Cell>")
 
                 worksheetsXML.Append("</Row>")
             Next

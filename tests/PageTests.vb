@@ -40,7 +40,7 @@ Public Class PageTests
         Assert.Equal({Today.Day.ToString, Today.Month.ToString, Today.Year.ToString}, {page.Selected("RdoDues_DdlDay"), page.Selected("RdoDues_DdlMonth"), page.Selected("RdoDues_DdlYear")})
         Assert.Equal({"AAA=BRITETIX-AAA", "BBB=BRITETIX-BBB"}, page.Options("ddlCompany"))
         Assert.Equal({"-1=--All--", "1=North Store", "2=South Store"}, page.Options("ddlWhareHouse"))
-        Assert.Equal({"-1=--All--", "5-1=Daily Order"}, page.Options("ddlTemplateName"))
+        Assert.Equal({"-1=--All--", "5-1=Orders &lt;A&amp;B&gt;"}, page.Options("ddlTemplateName"))
         Assert.Equal({"DO0331/000042", "DO1226/000007"}, page.DocumentNumbers)
     End Sub
 
@@ -64,6 +64,7 @@ Public Class PageTests
 
         page.Post("btnShowReport", "Show Report", "ddlWhareHouse", "-1", "ddlTemplateName", "5-1")
         Assert.Equal({"DO0331/000042"}, page.DocumentNumbers)
+        Assert.Contains("<td>Orders &lt;A&amp;B&gt;</td>", page.Table)
 
         Dim before As String = page.Table
         page.Post("btnShowReport", "Show Report", "RdoDocs_DdlDay", "31", "RdoDocs_DdlMonth", "11")
@@ -79,6 +80,7 @@ Public Class PageTests
         Assert.Contains("<Worksheet ss:Name=""data"">", page.Body)
         Assert.Equal(4, Regex.Matches(page.Body, "<Row>").Count)
         Assert.Contains("<Data ss:Type=""String"">Widget {0}</Data>", page.Body)
+        Call New System.Xml.XmlDocument().LoadXml(page.Body)
         Assert.Equal({"10 " & name, "11 " & name}, MappedFileNames())
 
         page.Open()
