@@ -20,18 +20,6 @@ Partial Class Inventory_DeliveryOrderExportToExcel
     ''' </summary>
     Private InvC As New System.Globalization.CultureInfo("en-US")
 
-    Protected ReadOnly Property Profile() As System.Web.Profile.DefaultProfile
-        Get
-            Return CType(Context.Profile, System.Web.Profile.DefaultProfile)
-        End Get
-    End Property
-
-    Protected ReadOnly Property ApplicationInstance() As System.Web.HttpApplication
-        Get
-            Return Context.ApplicationInstance
-        End Get
-    End Property
-
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
 
 
