@@ -100,7 +100,7 @@ Partial Class Inventory_DeliveryOrderExportToExcel
         ' Deleted=0 is applied only together with the company filter. With an empty code, every
         ' linked level is listed, deleted ones included.
         If companyName <> "" Then
-            sql += " WHERE pl.Deleted=0 AND st.CompanyCode='" + MySqlHelper.EscapeString(companyName.ToString) + "'"
+            sql += " WHERE pl.Deleted=0 AND st.CompanyCode='" + MySqlHelper.EscapeString(companyName) + "'"
         End If
 
         sql += " ORDER BY productlevelname"
@@ -162,16 +162,14 @@ Partial Class Inventory_DeliveryOrderExportToExcel
         str.Append("<th nowrap=""nowrap"" style=""width:15%;"">TemplateName</th>")
         str.Append("</tr></thead>")
 
-        Dim templateInfo As String
         Dim templateid As Integer
         Dim templateshopid As Integer
-        Dim t_Dat As String() = New String(1) {}
+        Dim t_Dat As String()
 
 
         ' *** get value from dropdown templatename ***
         If ddlTemplateName.SelectedValue <> "-1" Then
-            templateInfo = ddlTemplateName.SelectedValue
-            t_Dat = templateInfo.Split("-")
+            t_Dat = ddlTemplateName.SelectedValue.Split("-")
             templateid = t_Dat(0)
             templateshopid = t_Dat(1)
         Else
@@ -223,7 +221,7 @@ Partial Class Inventory_DeliveryOrderExportToExcel
 
                 runDocNum = genDocNo(t_Data.Rows(n).Item("DocumentTypeHeader"), CInt(t_Data.Rows(n).Item("DocumentMonth")), CInt(t_Data.Rows(n).Item("DocumentYear")), CInt(t_Data.Rows(n).Item("DocumentNumber")))
 
-                str.Append("<td>" & Server.HtmlEncode(runDocNum.ToString) & "")
+                str.Append("<td>" & Server.HtmlEncode(runDocNum) & "")
                 str.Append("</td>")
 
                 If Not IsDBNull(t_Data.Rows(n).Item("DocumentDate")) Then
@@ -287,15 +285,13 @@ Partial Class Inventory_DeliveryOrderExportToExcel
         Dim t_Dat As New DataTable
         Dim docdetail As New DataTable
 
-        Dim templateInfo As String
         Dim templateid As Integer
         Dim templateshopid As Integer
-        Dim t_Dats As String() = New String(1) {}
+        Dim t_Dats As String()
 
         ' *** get value from dropdown templatename ***
         If ddlTemplateName.SelectedValue <> "-1" Then
-            templateInfo = ddlTemplateName.SelectedValue
-            t_Dats = templateInfo.Split("-")
+            t_Dats = ddlTemplateName.SelectedValue.Split("-")
             templateid = t_Dats(0)
             templateshopid = t_Dats(1)
         Else
@@ -326,8 +322,7 @@ Partial Class Inventory_DeliveryOrderExportToExcel
         ' mapping row but adds nothing to the sheet.
         docdetail = getDocumentDetail(templateid, templateshopid, ddlCompany.SelectedValue, ddlWhareHouse.SelectedValue, DbUtils.FormatDate(dateStart), DbUtils.FormatDate(dateEnd), ddlDocumentStatus.SelectedValue)
         Dim xlsContent As String = ""
-        Dim dtNow As New DateTime
-        dtNow = Now
+        Dim dtNow As DateTime = Now
         ' The name has one-second resolution. Two exports in the same second share a file name in
         ' the mapping table.
         Dim fileNameofReport As String = "DeliveryOrder_" + dtNow.ToString("yyyyMMddHHmmss", InvC) + ".xls"
@@ -377,10 +372,8 @@ Partial Class Inventory_DeliveryOrderExportToExcel
 
     Function genDocNo(ByVal docHeader As String, ByVal docMonth As Integer, ByVal docYear As Integer, ByVal docNumber As Integer) As String
         Dim strSpace As String = ""
-        Dim runNo As String = ""
         Dim runYear As String = ""
         Dim runSpace As String = ""
-        Dim runDocNo As String = ""
 
         ' The Right calls work on the string form of each sum. Month 3 becomes 103 and gives "03",
         ' year 2031 gives "31", and number 42 becomes 1000042 and gives "000042", so the result is
@@ -388,15 +381,12 @@ Partial Class Inventory_DeliveryOrderExportToExcel
         strSpace = 100 + docMonth
         runYear = docYear
         runSpace = 1000000 + docNumber
-        runDocNo = docHeader & Right(strSpace, 2) & Right(runYear, 2) & "/" & Right(runSpace, 6)
-
-        Return runDocNo
+        Return docHeader & Right(strSpace, 2) & Right(runYear, 2) & "/" & Right(runSpace, 6)
 
     End Function
 
     Function getDocument(ByVal templateId As Integer, ByVal templateShopId As Integer, ByVal companyCode As String, ByVal WHShopId As Integer, ByVal startDate As String, ByVal endDate As String, ByVal statusExport As Integer) As DataTable
 
-        Dim t_Dat As New DataTable
         Dim strSql As String = ""
         Dim docNumberSql As String = ""
         ' -1 is the value of the "--All--" entry added in getWHShop. Any other value restricts the
@@ -406,7 +396,7 @@ Partial Class Inventory_DeliveryOrderExportToExcel
         End If
         ' Only document type 17 with DocumentStatus 2 is listed. This is the same type that
         ' getTemplate reads templates for.
-        strSql = "SELECT d.documentid,d.ShopID,d.DocumentDate,pl.ProductLevelName, dt.DocumentTypeHeader, d.DocumentMonth,d.DocumentYear,d.DocumentNumber,mpd.filename,mpd.insertdate,dtp.TemplateName FROM document d INNER JOIN productlevel pl ON d.ShopID=pl.ProductLevelID  INNER JOIN documenttype dt ON d.documenttypeid=dt.documenttypeid AND dt.langid=1 AND d.shopid=dt.shopid LEFT JOIN documenttemplate dtp ON d.fromtemplateid=dtp.Templateid AND d.fromtemplateshopid=dtp.Templateshopid LEFT JOIN mapping_exportrequestdocument mpd ON d.documentid=mpd.documentid AND d.ShopID=mpd.shopid WHERE d.documenttypeid = 17 And d.DocumentStatus = 2 And d.DocumentDate>=" & startDate & " And d.DocumentDate<=" & endDate & " AND d.ShopID IN(SELECT shopid FROM shopextdata WHERE companycode='" & MySqlHelper.EscapeString(companyCode.ToString) & "'" & docNumberSql & ")"
+        strSql = "SELECT d.documentid,d.ShopID,d.DocumentDate,pl.ProductLevelName, dt.DocumentTypeHeader, d.DocumentMonth,d.DocumentYear,d.DocumentNumber,mpd.filename,mpd.insertdate,dtp.TemplateName FROM document d INNER JOIN productlevel pl ON d.ShopID=pl.ProductLevelID  INNER JOIN documenttype dt ON d.documenttypeid=dt.documenttypeid AND dt.langid=1 AND d.shopid=dt.shopid LEFT JOIN documenttemplate dtp ON d.fromtemplateid=dtp.Templateid AND d.fromtemplateshopid=dtp.Templateshopid LEFT JOIN mapping_exportrequestdocument mpd ON d.documentid=mpd.documentid AND d.ShopID=mpd.shopid WHERE d.documenttypeid = 17 And d.DocumentStatus = 2 And d.DocumentDate>=" & startDate & " And d.DocumentDate<=" & endDate & " AND d.ShopID IN(SELECT shopid FROM shopextdata WHERE companycode='" & MySqlHelper.EscapeString(companyCode) & "'" & docNumberSql & ")"
 
 
         ' 1 keeps documents with no mapping row (not exported), 2 keeps those with one (exported),
@@ -426,20 +416,18 @@ Partial Class Inventory_DeliveryOrderExportToExcel
         End If
         strSql = strSql & " ORDER BY pl.ProductLevelName,d.DocumentDate"
 
-        t_Dat = objDB.List(strSql, objCnn)
-        getDocument = t_Dat
+        Return objDB.List(strSql, objCnn)
 
     End Function
 
     Function getDocumentDetail(ByVal templateId As Integer, ByVal templateShopId As Integer, ByVal companyCode As String, ByVal WHShopId As Integer, ByVal startDate As String, ByVal endDate As String, ByVal statusExport As Integer) As DataTable
 
-        Dim t_Dat As New DataTable
         Dim strSql As String = ""
         Dim docNumberSql As String = ""
         If WHShopId > -1 Then
             docNumberSql = " and shopid=" & WHShopId
         End If
-        strSql = "SELECT d.documentid,d.ShopID,d.DocumentDate,pl.ProductLevelName, dt.DocumentTypeHeader, d.DocumentMonth,d.DocumentYear,d.DocumentNumber,mpd.filename,mpd.insertdate,dtp.TemplateName,m.MaterialCode,m.MaterialName,dd.UnitName,dd.ProductAmount, CONCAT(st.WHShopCode,'-',st.CompanyCode)AS customercode,CONCAT('BRITETIX','-',st.CompanyCode)AS Storerkey FROM document d INNER JOIN docdetail dd ON d.documentid=dd.DocumentID AND d.ShopID=dd.ShopID  INNER JOIN materials m ON dd.ProductID=m.MaterialID INNER JOIN productlevel pl ON d.ShopID=pl.ProductLevelID  INNER JOIN shopextdata st  ON pl.ProductLevelID=st.ShopID INNER JOIN documenttype dt ON d.documenttypeid=dt.documenttypeid AND dt.langid=1 AND d.shopid=dt.shopid LEFT JOIN documenttemplate dtp ON d.fromtemplateid=dtp.Templateid AND d.fromtemplateshopid=dtp.Templateshopid LEFT JOIN mapping_exportrequestdocument mpd ON d.documentid=mpd.documentid AND d.ShopID=mpd.shopid WHERE d.documenttypeid = 17 And d.DocumentStatus = 2 And d.DocumentDate>=" & startDate & " And d.DocumentDate<=" & endDate & " AND d.ShopID IN(SELECT shopid FROM shopextdata WHERE companycode='" & MySqlHelper.EscapeString(companyCode.ToString) & "'" & docNumberSql & ")"
+        strSql = "SELECT d.documentid,d.ShopID,d.DocumentDate,pl.ProductLevelName, dt.DocumentTypeHeader, d.DocumentMonth,d.DocumentYear,d.DocumentNumber,mpd.filename,mpd.insertdate,dtp.TemplateName,m.MaterialCode,m.MaterialName,dd.UnitName,dd.ProductAmount, CONCAT(st.WHShopCode,'-',st.CompanyCode)AS customercode,CONCAT('BRITETIX','-',st.CompanyCode)AS Storerkey FROM document d INNER JOIN docdetail dd ON d.documentid=dd.DocumentID AND d.ShopID=dd.ShopID  INNER JOIN materials m ON dd.ProductID=m.MaterialID INNER JOIN productlevel pl ON d.ShopID=pl.ProductLevelID  INNER JOIN shopextdata st  ON pl.ProductLevelID=st.ShopID INNER JOIN documenttype dt ON d.documenttypeid=dt.documenttypeid AND dt.langid=1 AND d.shopid=dt.shopid LEFT JOIN documenttemplate dtp ON d.fromtemplateid=dtp.Templateid AND d.fromtemplateshopid=dtp.Templateshopid LEFT JOIN mapping_exportrequestdocument mpd ON d.documentid=mpd.documentid AND d.ShopID=mpd.shopid WHERE d.documenttypeid = 17 And d.DocumentStatus = 2 And d.DocumentDate>=" & startDate & " And d.DocumentDate<=" & endDate & " AND d.ShopID IN(SELECT shopid FROM shopextdata WHERE companycode='" & MySqlHelper.EscapeString(companyCode) & "'" & docNumberSql & ")"
 
         Select Case statusExport
             Case 1
@@ -456,8 +444,7 @@ Partial Class Inventory_DeliveryOrderExportToExcel
         ' then by material.
         strSql = strSql & " ORDER BY pl.ProductLevelName,d.DocumentDate,m.MaterialCode"
 
-        t_Dat = objDB.List(strSql, objCnn)
-        getDocumentDetail = t_Dat
+        Return objDB.List(strSql, objCnn)
 
     End Function
 
@@ -591,8 +578,6 @@ Partial Class Inventory_DeliveryOrderExportToExcel
 #Region "Create Worksheet"
     Function getWorksheets(ByVal dtData As DataTable, ByVal file_name As String) As String
 
-        Dim xlsContent As String
-        Dim xlsFile As StringBuilder
         Dim worksheetsXML As New StringBuilder
 
         ' Add rows containing data values.
@@ -646,15 +631,11 @@ Partial Class Inventory_DeliveryOrderExportToExcel
         ' The worksheet XML is passed as a format argument, not as part of the format string, so
         ' braces in cell data are copied as they are. If dtData has no rows, the workbook holds
         ' only the Styles block.
-        xlsFile = New StringBuilder(String.Format(workbookTemplateXML, worksheetsXML.ToString()))
-
-        xlsContent = xlsFile.ToString()
-        getWorksheets = xlsContent
+        Return String.Format(workbookTemplateXML, worksheetsXML.ToString())
 
     End Function
 
     Private Function getWorkbookTemplate() As String
-        Dim sSS As String
         Dim sbSS As New System.Text.StringBuilder(818)
         ' None of these literals contains a brace. AppendFormat would read a brace as a format
         ' item and break the template.
@@ -687,8 +668,7 @@ Partial Class Inventory_DeliveryOrderExportToExcel
         ' getWorksheets puts the worksheet XML.
         sbSS.Append("{0}</Workbook>")
 
-        sSS = sbSS.ToString()
-        getWorkbookTemplate = sSS
+        Return sbSS.ToString()
     End Function
 #End Region
 
