@@ -92,15 +92,15 @@ Partial Class Inventory_DeliveryOrderExportToExcel
 
     End Sub
 
-    Sub getWHShop(ByVal companyName As String)
+    Sub getWHShop(ByVal companyCode As String)
 
         Dim t_Data As New DataTable
         Dim sql As String = "SELECT pl.ProductLevelID, pl.ProductLevelName FROM productlevel pl INNER JOIN shopextdata st ON pl.ProductLevelID=st.ShopID "
 
         ' Deleted=0 is applied only together with the company filter. With an empty code, every
         ' linked level is listed, deleted ones included.
-        If companyName <> "" Then
-            sql += " WHERE pl.Deleted=0 AND st.CompanyCode='" + MySqlHelper.EscapeString(companyName) + "'"
+        If companyCode <> "" Then
+            sql += " WHERE pl.Deleted=0 AND st.CompanyCode='" + MySqlHelper.EscapeString(companyCode) + "'"
         End If
 
         sql += " ORDER BY productlevelname"
@@ -164,14 +164,14 @@ Partial Class Inventory_DeliveryOrderExportToExcel
 
         Dim templateid As Integer
         Dim templateshopid As Integer
-        Dim t_Dat As String()
+        Dim templateParts As String()
 
 
         ' *** get value from dropdown templatename ***
         If ddlTemplateName.SelectedValue <> "-1" Then
-            t_Dat = ddlTemplateName.SelectedValue.Split("-")
-            templateid = t_Dat(0)
-            templateshopid = t_Dat(1)
+            templateParts = ddlTemplateName.SelectedValue.Split("-")
+            templateid = templateParts(0)
+            templateshopid = templateParts(1)
         Else
             templateid = -1
             templateshopid = -1
@@ -287,13 +287,13 @@ Partial Class Inventory_DeliveryOrderExportToExcel
 
         Dim templateid As Integer
         Dim templateshopid As Integer
-        Dim t_Dats As String()
+        Dim templateParts As String()
 
         ' *** get value from dropdown templatename ***
         If ddlTemplateName.SelectedValue <> "-1" Then
-            t_Dats = ddlTemplateName.SelectedValue.Split("-")
-            templateid = t_Dats(0)
-            templateshopid = t_Dats(1)
+            templateParts = ddlTemplateName.SelectedValue.Split("-")
+            templateid = templateParts(0)
+            templateshopid = templateParts(1)
         Else
             templateid = -1
             templateshopid = -1
@@ -371,32 +371,32 @@ Partial Class Inventory_DeliveryOrderExportToExcel
     End Sub
 
     Function genDocNo(ByVal docHeader As String, ByVal docMonth As Integer, ByVal docYear As Integer, ByVal docNumber As Integer) As String
-        Dim strSpace As String = ""
+        Dim runMonth As String = ""
         Dim runYear As String = ""
-        Dim runSpace As String = ""
+        Dim runNumber As String = ""
 
         ' The Right calls work on the string form of each sum. Month 3 becomes 103 and gives "03",
         ' year 2031 gives "31", and number 42 becomes 1000042 and gives "000042", so the result is
         ' docHeader & "0331/000042". A number above 999999 keeps only its last six digits.
-        strSpace = 100 + docMonth
+        runMonth = 100 + docMonth
         runYear = docYear
-        runSpace = 1000000 + docNumber
-        Return docHeader & Right(strSpace, 2) & Right(runYear, 2) & "/" & Right(runSpace, 6)
+        runNumber = 1000000 + docNumber
+        Return docHeader & Right(runMonth, 2) & Right(runYear, 2) & "/" & Right(runNumber, 6)
 
     End Function
 
     Function getDocument(ByVal templateId As Integer, ByVal templateShopId As Integer, ByVal companyCode As String, ByVal WHShopId As Integer, ByVal startDate As String, ByVal endDate As String, ByVal statusExport As Integer) As DataTable
 
         Dim strSql As String = ""
-        Dim docNumberSql As String = ""
+        Dim shopIdSql As String = ""
         ' -1 is the value of the "--All--" entry added in getWHShop. Any other value restricts the
         ' company's shops to that one.
         If WHShopId > -1 Then
-            docNumberSql = " and shopid=" & WHShopId
+            shopIdSql = " and shopid=" & WHShopId
         End If
         ' Only document type 17 with DocumentStatus 2 is listed. This is the same type that
         ' getTemplate reads templates for.
-        strSql = "SELECT d.documentid,d.ShopID,d.DocumentDate,pl.ProductLevelName, dt.DocumentTypeHeader, d.DocumentMonth,d.DocumentYear,d.DocumentNumber,mpd.filename,mpd.insertdate,dtp.TemplateName FROM document d INNER JOIN productlevel pl ON d.ShopID=pl.ProductLevelID  INNER JOIN documenttype dt ON d.documenttypeid=dt.documenttypeid AND dt.langid=1 AND d.shopid=dt.shopid LEFT JOIN documenttemplate dtp ON d.fromtemplateid=dtp.Templateid AND d.fromtemplateshopid=dtp.Templateshopid LEFT JOIN mapping_exportrequestdocument mpd ON d.documentid=mpd.documentid AND d.ShopID=mpd.shopid WHERE d.documenttypeid = 17 And d.DocumentStatus = 2 And d.DocumentDate>=" & startDate & " And d.DocumentDate<=" & endDate & " AND d.ShopID IN(SELECT shopid FROM shopextdata WHERE companycode='" & MySqlHelper.EscapeString(companyCode) & "'" & docNumberSql & ")"
+        strSql = "SELECT d.documentid,d.ShopID,d.DocumentDate,pl.ProductLevelName, dt.DocumentTypeHeader, d.DocumentMonth,d.DocumentYear,d.DocumentNumber,mpd.filename,mpd.insertdate,dtp.TemplateName FROM document d INNER JOIN productlevel pl ON d.ShopID=pl.ProductLevelID  INNER JOIN documenttype dt ON d.documenttypeid=dt.documenttypeid AND dt.langid=1 AND d.shopid=dt.shopid LEFT JOIN documenttemplate dtp ON d.fromtemplateid=dtp.Templateid AND d.fromtemplateshopid=dtp.Templateshopid LEFT JOIN mapping_exportrequestdocument mpd ON d.documentid=mpd.documentid AND d.ShopID=mpd.shopid WHERE d.documenttypeid = 17 And d.DocumentStatus = 2 And d.DocumentDate>=" & startDate & " And d.DocumentDate<=" & endDate & " AND d.ShopID IN(SELECT shopid FROM shopextdata WHERE companycode='" & MySqlHelper.EscapeString(companyCode) & "'" & shopIdSql & ")"
 
 
         ' 1 keeps documents with no mapping row (not exported), 2 keeps those with one (exported),
@@ -423,11 +423,11 @@ Partial Class Inventory_DeliveryOrderExportToExcel
     Function getDocumentDetail(ByVal templateId As Integer, ByVal templateShopId As Integer, ByVal companyCode As String, ByVal WHShopId As Integer, ByVal startDate As String, ByVal endDate As String, ByVal statusExport As Integer) As DataTable
 
         Dim strSql As String = ""
-        Dim docNumberSql As String = ""
+        Dim shopIdSql As String = ""
         If WHShopId > -1 Then
-            docNumberSql = " and shopid=" & WHShopId
+            shopIdSql = " and shopid=" & WHShopId
         End If
-        strSql = "SELECT d.documentid,d.ShopID,d.DocumentDate,pl.ProductLevelName, dt.DocumentTypeHeader, d.DocumentMonth,d.DocumentYear,d.DocumentNumber,mpd.filename,mpd.insertdate,dtp.TemplateName,m.MaterialCode,m.MaterialName,dd.UnitName,dd.ProductAmount, CONCAT(st.WHShopCode,'-',st.CompanyCode)AS customercode,CONCAT('BRITETIX','-',st.CompanyCode)AS Storerkey FROM document d INNER JOIN docdetail dd ON d.documentid=dd.DocumentID AND d.ShopID=dd.ShopID  INNER JOIN materials m ON dd.ProductID=m.MaterialID INNER JOIN productlevel pl ON d.ShopID=pl.ProductLevelID  INNER JOIN shopextdata st  ON pl.ProductLevelID=st.ShopID INNER JOIN documenttype dt ON d.documenttypeid=dt.documenttypeid AND dt.langid=1 AND d.shopid=dt.shopid LEFT JOIN documenttemplate dtp ON d.fromtemplateid=dtp.Templateid AND d.fromtemplateshopid=dtp.Templateshopid LEFT JOIN mapping_exportrequestdocument mpd ON d.documentid=mpd.documentid AND d.ShopID=mpd.shopid WHERE d.documenttypeid = 17 And d.DocumentStatus = 2 And d.DocumentDate>=" & startDate & " And d.DocumentDate<=" & endDate & " AND d.ShopID IN(SELECT shopid FROM shopextdata WHERE companycode='" & MySqlHelper.EscapeString(companyCode) & "'" & docNumberSql & ")"
+        strSql = "SELECT d.documentid,d.ShopID,d.DocumentDate,pl.ProductLevelName, dt.DocumentTypeHeader, d.DocumentMonth,d.DocumentYear,d.DocumentNumber,mpd.filename,mpd.insertdate,dtp.TemplateName,m.MaterialCode,m.MaterialName,dd.UnitName,dd.ProductAmount, CONCAT(st.WHShopCode,'-',st.CompanyCode)AS customercode,CONCAT('BRITETIX','-',st.CompanyCode)AS Storerkey FROM document d INNER JOIN docdetail dd ON d.documentid=dd.DocumentID AND d.ShopID=dd.ShopID  INNER JOIN materials m ON dd.ProductID=m.MaterialID INNER JOIN productlevel pl ON d.ShopID=pl.ProductLevelID  INNER JOIN shopextdata st  ON pl.ProductLevelID=st.ShopID INNER JOIN documenttype dt ON d.documenttypeid=dt.documenttypeid AND dt.langid=1 AND d.shopid=dt.shopid LEFT JOIN documenttemplate dtp ON d.fromtemplateid=dtp.Templateid AND d.fromtemplateshopid=dtp.Templateshopid LEFT JOIN mapping_exportrequestdocument mpd ON d.documentid=mpd.documentid AND d.ShopID=mpd.shopid WHERE d.documenttypeid = 17 And d.DocumentStatus = 2 And d.DocumentDate>=" & startDate & " And d.DocumentDate<=" & endDate & " AND d.ShopID IN(SELECT shopid FROM shopextdata WHERE companycode='" & MySqlHelper.EscapeString(companyCode) & "'" & shopIdSql & ")"
 
         Select Case statusExport
             Case 1
@@ -576,13 +576,13 @@ Partial Class Inventory_DeliveryOrderExportToExcel
 #End Region
 
 #Region "Create Worksheet"
-    Function getWorksheets(ByVal dtData As DataTable, ByVal file_name As String) As String
+    Function getWorksheets(ByVal dtData As DataTable, ByVal sheetName As String) As String
 
         Dim worksheetsXML As New StringBuilder
 
         ' Add rows containing data values.
         If dtData.Rows.Count > 0 Then
-            worksheetsXML.Append("<Worksheet ss:Name=""" & file_name & """>")
+            worksheetsXML.Append("<Worksheet ss:Name=""" & sheetName & """>")
             worksheetsXML.Append(Environment.NewLine & "<Table>")
             ' Header row.
             worksheetsXML.Append(Environment.NewLine & "<Row>")
